@@ -109,7 +109,6 @@ Partial Class SysSettings
         'BGRadioButton
         '
         Me.BGRadioButton.AutoSize = True
-        Me.BGRadioButton.Checked = True
         Me.BGRadioButton.Location = New System.Drawing.Point(141, 5)
         Me.BGRadioButton.Name = "BGRadioButton"
         Me.BGRadioButton.Size = New System.Drawing.Size(40, 17)
