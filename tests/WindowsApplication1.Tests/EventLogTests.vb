@@ -22,14 +22,6 @@ Public Class EventLogTests
         "03,03,26,12,00" & vbTab & "Third" & vbTab & "3" & vbTab & "1",
         "05,03,26,09,00" & vbTab & "Later" & vbTab & "1" & vbTab & "1"}
 
-    ''' <summary>Picks the start and then the end date, raising CloseUp as Windows does.</summary>
-    Private Shared Sub Pick(ByVal V As VievEventLog, ByVal StartDay As Integer, ByVal EndDay As Integer)
-        For Each Day In {StartDay, EndDay}
-            V.DateTimePicker1.Value = New Date(2026, 3, Day, 8, 0, 0)
-            CallHidden(V.DateTimePicker1, "OnCloseUp", EventArgs.Empty)
-        Next
-    End Sub
-
     Private Shared Function Texts(ByVal V As VievEventLog) As String
         Dim Names = {"First", "Second", "Third", "Later"}
         Return Join(V.ListBox1.Items.Cast(Of String)().Select(Function(S) Names.First(Function(N) S.Contains(N))).ToArray(), " ")
@@ -52,7 +44,7 @@ Public Class EventLogTests
     <Fact>
     Public Sub DateRangeListsItsLinesColouredBySeverityAndSkipsABadLine()
         Dim V = OpenLog(SmallLog)
-        Pick(V, 1, 3)
+        Pick(V, New Date(2026, 3, 1), New Date(2026, 3, 3))
         Assert.Equal("First Second Third", Texts(V))
         Assert.EndsWith("is invalid. Skipping", Assert.Single(Messages))
         Assert.InRange(Hue(V, 0), 230, 250)
@@ -65,17 +57,17 @@ Public Class EventLogTests
         Dim V = OpenLog(SmallLog)
         Assert.Equal({"All", 1US, 2US}, V.ComboBox2.Items.Cast(Of Object)())
         V.ComboBox2.SelectedIndex = 1
-        Pick(V, 1, 31)
+        Pick(V, New Date(2026, 3, 1), New Date(2026, 3, 31))
         Assert.Equal("First Third Later", Texts(V))
         V.ComboBox1.SelectedIndex = 1
-        Pick(V, 1, 31)
+        Pick(V, New Date(2026, 3, 1), New Date(2026, 3, 31))
         Assert.Equal("Third", Texts(V))
     End Sub
 
     <Fact>
     Public Sub ReportMarksWarningsAndUrgentLinesBold()
         Dim V = OpenLog(SmallLog)
-        Pick(V, 1, 3)
+        Pick(V, New Date(2026, 3, 1), New Date(2026, 3, 3))
         Dim Report = Split(CStr(CallHidden(V, "GenerateReport")), vbCrLf)
         Assert.Equal({False, True, True}, Report.Take(3).Select(Function(L) L.StartsWith("$HDG")))
     End Sub
@@ -83,7 +75,7 @@ Public Class EventLogTests
     <Fact>
     Public Sub LongReportPreviewsOnMoreThanOnePage()
         Dim V = OpenLog(Enumerable.Range(1, 120).Select(Function(i) "02,03,26,11,00" & vbTab & "Line " & i & vbTab & "1" & vbTab & "1").ToArray())
-        Pick(V, 1, 3)
+        Pick(V, New Date(2026, 3, 1), New Date(2026, 3, 3))
         Dim Pages As Integer
         AddHandler V.logPrintDoc.PrintPage, Sub() Pages += 1
         Later(Sub() V.prnprvDialog.Close())

@@ -38,6 +38,14 @@ Public MustInherit Class UiTest
         Return Application.OpenForms.OfType(Of T)().LastOrDefault()
     End Function
 
+    ''' <summary>Picks the start and then the end date in the viewer, raising CloseUp as Windows does.</summary>
+    Protected Shared Sub Pick(ByVal V As VievEventLog, ByVal StartDate As Date, ByVal EndDate As Date)
+        For Each Day In {StartDate, EndDate}
+            V.DateTimePicker1.Value = Day
+            CallHidden(V.DateTimePicker1, "OnCloseUp", EventArgs.Empty)
+        Next
+    End Sub
+
     Protected Shared Function CallHidden(ByVal Target As Object, ByVal Name As String, ByVal ParamArray Args() As Object) As Object
         Return Target.GetType().GetMethod(Name, Hidden).Invoke(Target, Args)
     End Function
