@@ -11,8 +11,10 @@ Public Class MainWindowTests
     Public Sub MainWindowStartsAndOpensBothForms()
         WindowsApplication1.My.MySettings.Default.ComName = ""
         Dim F = StartMain(0)
-        Assert.Empty(Application.OpenForms.OfType(Of SplashScreen)())
+        ' The port is opened as the splash screen's second step, and the splash closes after it.
         Assert.Contains("Port  does not open", Messages)
+        Assert.Equal("1 of 2", SplashStep)
+        Assert.Empty(Application.OpenForms.OfType(Of SplashScreen)())
         Assert.Equal("Settings", F.SettingsToolStripMenuItem.Text)
 
         Dim Settings As SysSettings = Nothing

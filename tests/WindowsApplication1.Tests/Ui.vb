@@ -9,6 +9,8 @@ Imports System.Reflection
 Public MustInherit Class UiTest
     Implements IDisposable
     Protected ReadOnly Messages As New List(Of String)
+    ' The splash screen's step, "Val of MaxVal", when the last message box opened over it.
+    Protected SplashStep As String
     Private ReadOnly Closer As New Timer With {.Interval = 50}
     Protected Shared ReadOnly Hidden As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
 
@@ -54,6 +56,8 @@ Public MustInherit Class UiTest
         For Each F As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If F.GetType().Name = "MessageBoxForm" Then
                 Messages.Add(CStr(F.GetType().GetField("msgbox_text", Hidden).GetValue(F)))
+                Dim Splash = Open(Of SplashScreen)()
+                If Splash IsNot Nothing Then SplashStep = Splash.Val & " of " & Splash.MaxVal
                 F.Close()
             End If
         Next
