@@ -85,8 +85,8 @@ Public Class SysSettings
             MyL = 1
         End If
         ' IsNumeric accepts fractions, and the Short conversion rounds to even, so "2.5" is stored
-        ' as 2. Values above 32767 throw OverflowException.
-        If Not IsNumeric(WITextBox.Text) Then
+        ' as 2. A value that rounds to outside the Short range gets the same message.
+        If Not IsNumeric(WITextBox.Text) OrElse Math.Abs(Math.Round(Val(WITextBox.Text))) > Short.MaxValue Then
             If MyL = 1 Then
                 MessageBox.Show("Интервала между обходите трябва да е цяло число", "Грешна стойност")
             Else : MessageBox.Show("Walk Inteval must be an integer", "Data error")
@@ -97,7 +97,7 @@ Public Class SysSettings
         ' Each field is stored as soon as its check passes, so a later failure leaves earlier
         ' fields changed without an OK result.
         F1WI = Val(WITextBox.Text)
-        If Not IsNumeric(WTTextBox.Text) Then
+        If Not IsNumeric(WTTextBox.Text) OrElse Math.Abs(Math.Round(Val(WTTextBox.Text))) > Short.MaxValue Then
             If MyL = 1 Then
                 MessageBox.Show("Времето за обход трябва да е цяло число", "Грешна стойност")
             Else : MessageBox.Show("Walk duration must be an integer", "Data error")

@@ -24,7 +24,9 @@ Public Class SettingsTests
 
     <Theory>
     <InlineData("x", "1", "COM9", "pw", "Walk Inteval must be an integer")>
+    <InlineData("40000", "1", "COM9", "pw", "Walk Inteval must be an integer")>
     <InlineData("10", "x", "COM9", "pw", "Walk duration must be an integer")>
+    <InlineData("10", "40000", "COM9", "pw", "Walk duration must be an integer")>
     <InlineData("10", "11", "COM9", "pw", "Walk duration must be less than Walk interval!")>
     <InlineData("10", "5", "", "pw", "No Com port selected")>
     <InlineData("10", "5", "COM9", "", "Password missed")>
