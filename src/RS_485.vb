@@ -16,6 +16,8 @@ Public Class RS_485
     Dim RSInMsg As String
     Dim Post() As String
     Dim postw, postr As UShort
+    ' Held while a command is queued and while the timer step empties the queue.
+    Dim PostLock As New Object
     Dim MyIndex, MyGroup As UShort
     Dim SuccessTS As UShort = CUShort(0)
     Dim MyNomberReceivers As UShort = CUShort(0)
@@ -201,8 +203,11 @@ Public Class RS_485
             Dim SentString As String = String.Format("${0,1:X1}{1,2:X2}" + MyMessage, MyGroup, MyAddress)
             ' Slots start at 1, so Post(0) is never a queued entry. PortOpen must run first,
             ' because Post is only allocated there. A write past slot 100 throws to the caller.
-            postw += CUShort(1)
-            Post(postw) = SentString
+            ' The entry is stored before postw counts it, so the timer never reads an empty slot.
+            SyncLock PostLock
+                Post(postw + CUShort(1)) = SentString
+                postw += CUShort(1)
+            End SyncLock
         Catch ex As Exception
             Throw ex
         End Try
@@ -241,12 +246,14 @@ Public Class RS_485
                             ' A broadcast is taken off the queue at once, without a WAIT_RESPONCE
                             ' step.
                             postr += CUShort(1)
-                            If postr >= postw Then
-                                postr = CUShort(0)
-                                postw = CUShort(0)
-                                TxState = CUShort(RSState.SEND_TS)
-                                MyIndex = CUShort(1)
-                            End If
+                            SyncLock PostLock
+                                If postr >= postw Then
+                                    postr = CUShort(0)
+                                    postw = CUShort(0)
+                                    TxState = CUShort(RSState.SEND_TS)
+                                    MyIndex = CUShort(1)
+                                End If
+                            End SyncLock
                         Else
                             TxState += CUShort(1)
                         End If
@@ -270,14 +277,16 @@ Public Class RS_485
                 If MyAnswer = CUShort(1) Then
                     postr += CUShort(1)
                     MyAnswer = CUShort(0)
-                    If postr >= postw Then
-                        postr = CUShort(0)
-                        postw = CUShort(0)
-                        TxState += CUShort(1)
-                        MyIndex = CUShort(1)
-                    Else
-                        TxState -= CUShort(1)
-                    End If
+                    SyncLock PostLock
+                        If postr >= postw Then
+                            postr = CUShort(0)
+                            postw = CUShort(0)
+                            TxState += CUShort(1)
+                            MyIndex = CUShort(1)
+                        Else
+                            TxState -= CUShort(1)
+                        End If
+                    End SyncLock
                 Else
                     TxState += CUShort(1)
                     MyIndex = CUShort(1)
