@@ -119,10 +119,9 @@ Public Class VievEventLog
         ' The background is painted before this check, so an empty list still repaints.
         If e.Index < 0 Then Return
         Dim br As Brush = Brushes.Black
-        ' The severity is the trailing digits of the item, so reversing the text lets Val read it
-        ' from the front. For example, "...  3" becomes "3  ..." and reads as 3. A two-digit value
-        ' is read reversed (12 reads as 21), so it matches no colour and is drawn black.
-        Dim ST As Double = Val(StrReverse(CStr(ListBox1.Items(e.Index))))
+        ' The severity is the text after the item's last space. For example, "...  3" reads as 3.
+        ' A value other than 1 to 3 matches no colour and is drawn black.
+        Dim ST As Double = Val(Mid(CStr(ListBox1.Items(e.Index)), InStrRev(CStr(ListBox1.Items(e.Index)), " ") + 1))
         If ST = 1 Then
             br = Brushes.Blue
         ElseIf ST = 2 Then
@@ -227,11 +226,14 @@ Public Class VievEventLog
                     topMg = topMg + CShort(stTxtSize.Height) 'New top margin
                     txtRect = New RectangleF(leftMg, topMg, pw, ph) 'New print text rectangle
                     linesPerPage += 1 'Count print lines per page
+                    printFont.Dispose()
                 Else
                     'When it is not enough in the physical height
+                    printFont.Dispose()
                     Exit For
                 End If
             Next
+            strFm.Dispose()
             charIndex += linesPerPage
             ' 4. Check if the lines printed so far are fewer than the report lines
             '    there's next page, otherwise no next page
