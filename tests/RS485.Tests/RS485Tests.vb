@@ -17,6 +17,9 @@ Public Class RS485Tests
     Private ReadOnly Events As New List(Of String)
 
     Public Sub New()
+        ' With few cores the pool is slow to add threads for the timer and both ports' events,
+        ' so a reply could come late enough for RS_485 to read two replies as one.
+        ThreadPool.SetMinThreads(16, 16)
         Socat = Process.Start("socat", $"pty,raw,echo=0,link={Link}A pty,raw,echo=0,link={Link}B")
         WaitFor(Function() File.Exists(Link & "A") AndAlso File.Exists(Link & "B"))
         Bus = New Bus(Link & "B", 2, BusOut)
