@@ -189,7 +189,7 @@ Public Class RS_485
         If Debug Then
             MyTau = CUShort(1000)
         End If
-        TxState = CUShort(0)
+        TxState = CUShort(RSState.BEGIN_CHECK)
         postr = CUShort(0)
         postw = CUShort(0)
         MyTimer.Interval = CDbl(MyTau)
@@ -223,8 +223,8 @@ Public Class RS_485
     Private Sub MyTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyTimer.Elapsed
         ' With no known receivers, queued commands are held back. The bus keeps alternating
         ' between the AD query and its wait until a receiver answers.
-        If MyNomberReceivers = CUShort(0) And TxState < CUShort(4) Then
-            TxState = CUShort(4)
+        If MyNomberReceivers = CUShort(0) And TxState < RSState.SEND_AD Then
+            TxState = CUShort(RSState.SEND_AD)
         End If
         ' Stopped while the step runs, so an AutoReset tick cannot start a second step on top of
         ' this one.
@@ -351,7 +351,7 @@ Public Class RS_485
                     If ADE_RCV Or RCV_NF Then
                         TxState += CUShort(1)
                     Else
-                        TxState = CUShort(0)
+                        TxState = CUShort(RSState.BEGIN_CHECK)
                     End If
                 Else
                     ' Goes back to SEND_TS for the same or the next receiver.
