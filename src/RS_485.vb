@@ -19,13 +19,13 @@ Public Class RS_485
     ' Held while a command is queued and while the timer step empties the queue.
     Dim PostLock As New Object
     Dim MyIndex, MyGroup As UShort
-    Dim SuccessTS As UShort = CUShort(0)
-    Dim MyNomberReceivers As UShort = CUShort(0)
-    Dim MyTau As UShort = CUShort(100)
-    Dim MyAnswer As UShort = CUShort(0)
+    Dim SuccessTS As UShort = 0
+    Dim MyNomberReceivers As UShort = 0
+    Dim MyTau As UShort = 100
+    Dim MyAnswer As UShort = 0
     Dim MyTime As Date
-    Dim OldMinute As UShort = CUShort(0)
-    Dim NoResponceCount As UShort = CUShort(0)
+    Dim OldMinute As UShort = 0
+    Dim NoResponceCount As UShort = 0
     Dim F1Streamer As Byte
     Dim RCV_NF As Boolean = False
     Dim ADR_RCV, ADE_RCV As Boolean
@@ -162,7 +162,7 @@ Public Class RS_485
         Try
             With MySerialPort
                 .PortName = Name
-                .BaudRate = CInt(BRset.ToString)
+                .BaudRate = BRset
                 .Parity = IO.Ports.Parity.None
                 .DataBits = 8
                 .StopBits = IO.Ports.StopBits.One
@@ -173,26 +173,26 @@ Public Class RS_485
         Catch ex As Exception
             Throw ex
         End Try
-        postw = CUShort(0)
-        postr = CUShort(0)
+        postw = 0
+        postr = 0
         ' Opening the port drops anything still queued.
         ReDim Post(100)
         MyTimer.AutoReset = True
         ' The baud-based default applies only when Tau was set to 0, since MyTau starts at 100.
         ' Tau is the tick interval in milliseconds.
-        If MyTau = CUShort(0) Then
+        If MyTau = 0 Then
             If BRset = 9600 Then
-                MyTau = CUShort(200)
-            Else : MyTau = CUShort(100)
+                MyTau = 200
+            Else : MyTau = 100
             End If
         End If
         If Debug Then
-            MyTau = CUShort(1000)
+            MyTau = 1000
         End If
         TxState = CUShort(RSState.BEGIN_CHECK)
-        postr = CUShort(0)
-        postw = CUShort(0)
-        MyTimer.Interval = CDbl(MyTau)
+        postr = 0
+        postw = 0
+        MyTimer.Interval = MyTau
         MyTimer.Start()
     End Sub
     Public Sub PostWrite(ByVal MyGroup As UShort, ByVal MyAddress As UShort, ByVal MyMessage As String)
@@ -205,7 +205,7 @@ Public Class RS_485
             ' because Post is only allocated there. A write past slot 100 throws to the caller.
             ' The entry is stored before postw counts it, so the timer never reads an empty slot.
             SyncLock PostLock
-                Post(postw + CUShort(1)) = SentString
+                Post(postw + 1) = SentString
                 postw += CUShort(1)
             End SyncLock
         Catch ex As Exception
@@ -223,7 +223,7 @@ Public Class RS_485
     Private Sub MyTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyTimer.Elapsed
         ' With no known receivers, queued commands are held back. The bus keeps alternating
         ' between the AD query and its wait until a receiver answers.
-        If MyNomberReceivers = CUShort(0) And TxState < RSState.SEND_AD Then
+        If MyNomberReceivers = 0 And TxState < RSState.SEND_AD Then
             TxState = CUShort(RSState.SEND_AD)
         End If
         ' Stopped while the step runs, so an AutoReset tick cannot start a second step on top of
@@ -235,29 +235,29 @@ Public Class RS_485
                     If Me.MySerialPort.IsOpen Then
                         Dim SentString As String, Esit As UShort
                         Post(0) = Nothing
-                        SentString = Post(postr + CUShort(1))
+                        SentString = Post(postr + 1)
                         ' Characters 3 and 4 are the address. A match at 3 means address 00, which
                         ' gets no reply. For "$100SS0" the match is at 3.
                         Esit = CUShort(InStr(3, SentString, "00", CompareMethod.Text))
-                        If Esit = CUShort(3) Then
+                        If Esit = 3 Then
                             If InStr(SentString, "000SS0", CompareMethod.Text) > 0 Then '!!!
-                                MyNomberReceivers = CUShort(1) '!!!
+                                MyNomberReceivers = 1 '!!!
                             End If
                             ' A broadcast is taken off the queue at once, without a WAIT_RESPONCE
                             ' step.
                             postr += CUShort(1)
                             SyncLock PostLock
                                 If postr >= postw Then
-                                    postr = CUShort(0)
-                                    postw = CUShort(0)
+                                    postr = 0
+                                    postw = 0
                                     TxState = CUShort(RSState.SEND_TS)
-                                    MyIndex = CUShort(1)
+                                    MyIndex = 1
                                 End If
                             End SyncLock
                         Else
                             TxState += CUShort(1)
                         End If
-                        MyAnswer = CUShort(0)
+                        MyAnswer = 0
                         Try
                             Me.MySerialPort.Write(SentString + vbCrLf)
                         Catch ex As Exception
@@ -269,40 +269,40 @@ Public Class RS_485
                     End If
                 Else
                     TxState = CUShort(RSState.SEND_TS)
-                    MyIndex = CUShort(1)
+                    MyIndex = 1
                 End If
             Case RSState.WAIT_RESPONCE
                 ' An answered entry goes back to BEGIN_CHECK for the next one. An unanswered one
                 ' stays queued and is resent after the clock sweep.
-                If MyAnswer = CUShort(1) Then
+                If MyAnswer = 1 Then
                     postr += CUShort(1)
-                    MyAnswer = CUShort(0)
+                    MyAnswer = 0
                     SyncLock PostLock
                         If postr >= postw Then
-                            postr = CUShort(0)
-                            postw = CUShort(0)
+                            postr = 0
+                            postw = 0
                             TxState += CUShort(1)
-                            MyIndex = CUShort(1)
+                            MyIndex = 1
                         Else
                             TxState -= CUShort(1)
                         End If
                     End SyncLock
                 Else
                     TxState += CUShort(1)
-                    MyIndex = CUShort(1)
+                    MyIndex = 1
                 End If
             Case RSState.SEND_TS
                 Dim SentString As String
                 If Me.MySerialPort.IsOpen Then
                     ' Index 1 starts a sweep. The whole sweep uses one captured time.
-                    If MyIndex = CUShort(1) Then
+                    If MyIndex = 1 Then
                         MyTime = Now
-                        RCV_NF_Nomber = CUShort(0)
+                        RCV_NF_Nomber = 0
                     End If
                     If MyTime.Minute <> OldMinute Then
                         ' Years are sent as two digits from 2000.
                         SentString = String.Format("${0,1:X1}{1,2:X2}TS{2,2:D2}{3,2:D2}{4,2:D2}{5,2:D2}{6,2:D2}" + vbCrLf, _
-                        MyGroup, MyIndex, MyTime.Year - CUShort(2000), MyTime.Month, _
+                        MyGroup, MyIndex, MyTime.Year - 2000, MyTime.Month, _
                         MyTime.Day, MyTime.Hour, MyTime.Minute)
                         ' OldMinute changes only after the last receiver, so every receiver in
                         ' this sweep gets the full time.
@@ -319,35 +319,35 @@ Public Class RS_485
                     If Debug Then
                         RaiseEvent NewRSSend("Send: " + SentString)
                     End If
-                    MyAnswer = CUShort(0)
+                    MyAnswer = 0
                     TxState += CUShort(1)
                 End If
             Case RSState.WAIT_TS
-                If MyAnswer = CUShort(0) Then
+                If MyAnswer = 0 Then
                     NoResponceCount += CUShort(1)
                     ' A receiver is polled up to 4 ticks in a row before it is reported and
                     ' skipped.
-                    If NoResponceCount >= CUShort(4) Then
-                        NoResponceCount = CUShort(0)
+                    If NoResponceCount >= 4 Then
+                        NoResponceCount = 0
                         RaiseEvent ReceiverMissed(Me.MySerialPort.PortName, MyIndex)
                         MyIndex += CUShort(1)
                     End If
                 Else
-                    NoResponceCount = CUShort(0)
+                    NoResponceCount = 0
                     SuccessTS += CUShort(1)
                     MyIndex += CUShort(1)
                 End If
-                If MyIndex > CUShort(NomberReceivers) Then
+                If MyIndex > NomberReceivers Then
                     If SuccessTS = MyNomberReceivers Then
                         If RCV_NF Then
                             RCV_NF = False
                             ' Receiver 0 signals that every receiver answered again after an
                             ' earlier miss.
-                            RaiseEvent ReceiverMissed(Me.MySerialPort.PortName, CUShort(0))
+                            RaiseEvent ReceiverMissed(Me.MySerialPort.PortName, 0)
                         End If
                     Else : RCV_NF = True
                     End If
-                    SuccessTS = CUShort(0)
+                    SuccessTS = 0
                     If ADE_RCV Or RCV_NF Then
                         TxState += CUShort(1)
                     Else
@@ -355,7 +355,7 @@ Public Class RS_485
                     End If
                 Else
                     ' Goes back to SEND_TS for the same or the next receiver.
-                    TxState = CUShort(TxState - CUShort(1))
+                    TxState -= CUShort(1)
                 End If
             Case RSState.SEND_AD
                 If Me.MySerialPort.IsOpen Then
@@ -379,7 +379,7 @@ Public Class RS_485
                     End If
                     ' The sweep restarts at 1 so the new receiver gets the clock.
                     TxState = CUShort(RSState.SEND_TS)
-                    MyIndex = CUShort(1)
+                    MyIndex = 1
                 Else : TxState = CUShort(RSState.BEGIN_CHECK)
                 End If
         End Select
@@ -415,7 +415,7 @@ Public Class RS_485
         End If
         ' NOK must be tested before OK, because "NOK" also contains "OK".
         If InStr(tmp, "NOK", CompareMethod.Text) > 1 Then
-            RaiseEvent NewDataReceived(Me.MySerialPort.PortName, CUShort(0))
+            RaiseEvent NewDataReceived(Me.MySerialPort.PortName, 0)
             Exit Sub
         End If
         If InStr(tmp, "OK", CompareMethod.Text) > 1 Then
@@ -427,14 +427,14 @@ Public Class RS_485
                 tmp = ""
                 Exit Sub
             End Try
-            MyAnswer = CUShort(1)
+            MyAnswer = 1
             NewCommand = Nothing
             Dim StrLen As UShort = CUShort(Len(tmp))
             If StrLen > LenCode Then
                 NewCode = Mid(tmp, 8, 16)
                 ' This is the zero-based index with three characters after it. The last of those
                 ' is the Chr(0) that replaced the CRLF.
-                NewCommand = tmp(StrLen - CUShort(4))
+                NewCommand = tmp(StrLen - 4)
                 ' Only command R updates Part and raises the event.
                 Select Case CType(NewCommand, String)
                     Case "R"
@@ -442,7 +442,7 @@ Public Class RS_485
                         MyCommonPart.Address = DevAddress
                         MyCommonPart.Code = NewCode
                         MyCommonPart.Command = NewCommand
-                        RaiseEvent NewDataReceived(Me.MySerialPort.PortName, CUShort(0))
+                        RaiseEvent NewDataReceived(Me.MySerialPort.PortName, 0)
                 End Select
             End If
         End If
