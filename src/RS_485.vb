@@ -401,7 +401,7 @@ Public Class RS_485
         tmp = RSInMsg.Replace(vbCrLf, Chr(0))
         RSInMsg = ""
         ' Bytes before the first "$" are dropped. Text with no "$" is kept as it is.
-        If InStr(tmp, ChrW(36), CompareMethod.Text) > 1 Then
+        If InStr(tmp, "$", CompareMethod.Text) > 1 Then
             tmp = Mid(tmp, InStr(tmp, "$", CompareMethod.Text))
         End If
         MyInMsg = tmp
