@@ -75,7 +75,7 @@ Public Class SysSettings
 
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
+    Private Sub SaveButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
 
         ' Language is read from the checked button because both change handlers also run when
         ' their button is unchecked.
@@ -138,7 +138,7 @@ Public Class SysSettings
         Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
-    Private Sub RadioButton1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ENRadioButton.CheckedChanged
+    Private Sub ENRadioButton_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ENRadioButton.CheckedChanged
         MyL = 0
         Me.Text = "System Settings"
         LangLabel.Text = "Language"
@@ -150,7 +150,7 @@ Public Class SysSettings
 
     End Sub
 
-    Private Sub RadioButton2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BGRadioButton.CheckedChanged
+    Private Sub BGRadioButton_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BGRadioButton.CheckedChanged
         MyL = 1
         Me.Text = "Системни настройки"
         LangLabel.Text = "Език"

@@ -14,7 +14,7 @@ Public Class VievEventLog
         End Set
     End Property
 
-    Private Sub Form4_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub VievEventLog_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Label2.ForeColor = Color.Blue
         If Form1.MyLang = 1 Then
             Me.Label2.Text = "Начална дата"
@@ -49,7 +49,7 @@ Public Class VievEventLog
         End If
     End Sub
 
-    Private Sub DateTimePicker1_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DateTimePicker1.CloseUp
+    Private Sub DateTimePicker1_CloseUp(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DateTimePicker1.CloseUp
         ' Label2's text holds the picker state. The first CloseUp sets the start date and the next
         ' sets the end date. The list reloads only when the end date is not before the start.
         If Label2.Text = "Start date" Or Label2.Text = "Начална дата" Then
