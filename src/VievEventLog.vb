@@ -53,8 +53,7 @@ Public Class VievEventLog
         ' Label2's text holds the picker state. The first CloseUp sets the start date and the next
         ' sets the end date. The list reloads only when the end date is not before the start.
         If Label2.Text = "Start date" Or Label2.Text = "Начална дата" Then
-            t1 = Me.DateTimePicker1.Value
-            t1 = t1.Date
+            t1 = Me.DateTimePicker1.Value.Date
             If Form1.MyLang = 1 Then
                 Me.Label2.Text = "Крайна дата"
             Else
@@ -62,8 +61,7 @@ Public Class VievEventLog
             End If
             Label2.ForeColor = Color.Red
         Else
-            t2 = Me.DateTimePicker1.Value
-            t2 = t2.Date
+            t2 = Me.DateTimePicker1.Value.Date
             If Form1.MyLang = 1 Then
                 Me.Label2.Text = "Начална дата"
             Else
@@ -77,7 +75,6 @@ Public Class VievEventLog
         End If
     End Sub
     Private Sub LoadListBox()
-        Dim EventType() As Integer = {14, -1}
         Dim currentRow As String() 'Lines in EventLog
         Dim ADate As Date
         Dim SM, BM As UInt16
